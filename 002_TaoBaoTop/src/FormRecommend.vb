@@ -146,12 +146,12 @@ Public Class FormRecommend
                 myview.Sort = "时间 DESC"
                 DataGridViewM_History.Columns("时间").HeaderCell.SortGlyphDirection = SortOrder.Ascending
                 Dim checkCol2 As New DataGridViewLinkColumn()
+                DataGridViewM_History.Columns.Add(checkCol2)
                 checkCol2.Name = "发送"
                 checkCol2.UseColumnTextForLinkValue = True '显示文本框的内容
                 checkCol2.Text = "发送信息" '默认显示的内容
                 checkCol2.LinkBehavior = LinkBehavior.HoverUnderline '下划线
                 checkCol2.TrackVisitedState = True '保持访问状态
-                DataGridViewM_History.Columns.Add(checkCol2)
                 LinkLabelM_PCount.Text = CInt(MoniPage / 20) + 1 & "/" & CInt(MoniPage / 20) + 1
             End If
 
