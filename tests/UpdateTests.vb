@@ -48,14 +48,16 @@ Public Class UpdateTests
     <Fact>
     Public Sub NewerVersion_EndsShopProgram_DownloadsEachFile_RecordsVersion()
         Publish(Newer, "TopUpdate/Update.bat", "TopUpdate/a.txt")
-        Dim shopProgram = Path.Combine(app, "店铺哇旺旺")
-        File.Copy("/bin/sleep", shopProgram)
-        Dim shop = Process.Start(New ProcessStartInfo(shopProgram, "60") With {.UseShellExecute = False})
+        Dim shops As New List(Of Process)
+        For Each name In {"店铺哇旺旺", "TaoBaoTop"}
+            File.Copy("/bin/sleep", Path.Combine(app, name))
+            shops.Add(Process.Start(New ProcessStartInfo(Path.Combine(app, name), "60") With {.UseShellExecute = False}))
+        Next
 
         Dim run = RunUpdate(Nothing, TestServer.Proxy, "OK", "OK")
 
         Assert.Contains("确定将关闭现在的程序，并开始升级哦？", run.Output)
-        Assert.True(shop.HasExited)
+        Assert.All(shops, Sub(shop) Assert.True(shop.HasExited))
         For Each name In {"Update.bat", "a.txt"}
             Assert.Equal(File.ReadAllText(Path.Combine(server.Site, "TopUpdate", name)), File.ReadAllText(Path.Combine(app, name)))
             Assert.Contains("：" & name & "/共2个文件", run.Output)

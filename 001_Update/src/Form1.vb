@@ -64,12 +64,12 @@ Public Class Form1
     Sub DownFile()
         Try
             For Each ts As Process In Process.GetProcesses
-                If UCase(ts.ProcessName) = "店铺哇旺旺" Or UCase(ts.ProcessName) = "TAOPAOTOP" Then
+                If UCase(ts.ProcessName) = "店铺哇旺旺" Or UCase(ts.ProcessName) = "TAOBAOTOP" Then
                     ts.Kill()
                 End If
             Next
             For Each ts As Process In Process.GetProcesses
-                If UCase(ts.ProcessName) = "店铺哇旺旺" Or UCase(ts.ProcessName) = "TAOPAOTOP" Then
+                If UCase(ts.ProcessName) = "店铺哇旺旺" Or UCase(ts.ProcessName) = "TAOBAOTOP" Then
                     ts.Kill()
                 End If
             Next
@@ -81,7 +81,7 @@ Public Class Form1
         Try
             FilesSplit = TempDownName.Split("\")
             Dim i As Integer = 1
-            Me.TextBox1.AppendText("正在升级程序，这个过程可能需要几分钟，请耐心等待……" + vbCrLf)
+            Me.Invoke(New MethodInvoker(Sub() Me.TextBox1.AppendText("正在升级程序，这个过程可能需要几分钟，请耐心等待……" + vbCrLf)))
             Do
                 Dim TempLinUrl As String
                 Dim strFilePath As String
@@ -89,7 +89,7 @@ Public Class Form1
                 strFilePath = GetPathInStartup(FilesSplit(i - 1))
                 myWebclient = New WebClient
                 myWebclient.DownloadFile(TempLinUrl, strFilePath)
-                Me.TextBox1.AppendText("下载成功第" & i & "个文件：" & FilesSplit(i - 1) & "/共" & TempDownCount & "个文件" + vbCrLf)
+                Me.Invoke(New MethodInvoker(Sub() Me.TextBox1.AppendText("下载成功第" & i & "个文件：" & FilesSplit(i - 1) & "/共" & TempDownCount & "个文件" + vbCrLf)))
                 i = i + 1
             Loop Until i > CInt(TempDownCount)
         Catch ex As Exception

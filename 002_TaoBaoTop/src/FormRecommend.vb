@@ -50,7 +50,7 @@ Public Class FormRecommend
         Try
             Dim mmm As DataGridView = sender
             If mmm.Columns(e.ColumnIndex).Name = "发送" Then
-                If DataGridViewM_History.Item(2, e.RowIndex).Value = "" Then
+                If DataGridViewM_History.Item(2, e.RowIndex).Value.ToString = "" Then
                     MsgBox("对不起，无法发送信息哦！", MsgBoxStyle.Exclamation, Me.Text)
                     Exit Sub
                 End If
@@ -126,7 +126,8 @@ Public Class FormRecommend
                 MsgBox("开始时间大于结束时间,无法查询!", MsgBoxStyle.Exclamation, Me.Text)
                 Exit Sub
             End If
-            Post_MoniXMl2(0, 0)
+            Dim PostRet As String = Post_MoniXMl2(0, 0)
+            If PostRet <> "1" Then Throw New Exception(PostRet)
             Dim ds As New DataSet()
             ds.ReadXml("http://203.0.113.10:8000/Xml/Moni" & user_user_id & "Recommend.xml")
 
@@ -144,7 +145,7 @@ Public Class FormRecommend
                 Dim mydt As DataTable = DataGridViewM_History.DataSource
                 Dim myview As DataView = mydt.DefaultView
                 myview.Sort = "时间 DESC"
-                DataGridViewM_History.Columns("时间").HeaderCell.SortGlyphDirection = SortOrder.Ascending
+                DataGridViewM_History.Columns("时间").HeaderCell.SortGlyphDirection = SortOrder.Descending
                 Dim checkCol2 As New DataGridViewLinkColumn()
                 DataGridViewM_History.Columns.Add(checkCol2)
                 checkCol2.Name = "发送"
@@ -183,13 +184,13 @@ Public Class FormRecommend
             stream = New StreamReader(response.GetResponseStream(), Encoding.UTF8)
             Dim ret As String = stream.ReadToEnd().ToString()
             stream.Close()
-            response.Close()
             If InStr(1, response.ResponseUri.AbsoluteUri.ToString, "http://member1.taobao.com/member/login.jhtml") > 0 Then
                 '执行到此处说明帐号登陆被淘宝登陆拦截，里边的cookie信息已失效。
                 Post_MoniXMl2 = 0
             Else
                 Post_MoniXMl2 = 1
             End If
+            response.Close()
         Catch ex As Exception
             Post_MoniXMl2 = ex.Message.ToString
         End Try
