@@ -125,16 +125,13 @@ Public Class Form1
         Try
             'windows系统自带类 System.Net 
 
-            Dim DotHtml As String = myUrl
-
-            Dim MyUri As Uri = New Uri(myUrl)
             Dim ReqResp As WebRequest
             Dim HtmlRe As HttpWebRequest
             Dim ResHtml As HttpWebResponse
             Dim MyStream As Stream
             Dim MyStreamReader As StreamReader
             Dim Html As String
-            ReqResp = System.Net.WebRequest.Create(DotHtml)
+            ReqResp = System.Net.WebRequest.Create(myUrl)
             HtmlRe = CType(ReqResp, HttpWebRequest)
             ResHtml = CType(HtmlRe.GetResponse, HttpWebResponse)
             MyStream = ResHtml.GetResponseStream
