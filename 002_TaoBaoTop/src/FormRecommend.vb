@@ -48,21 +48,21 @@ Public Class FormRecommend
 
     Private Sub DataGridViewM_History_CellContentClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridViewM_History.CellContentClick
         Try
-            Dim mmm As DataGridView = sender
-            If mmm.Columns(e.ColumnIndex).Name = "发送" Then
+            Dim dgv As DataGridView = sender
+            If dgv.Columns(e.ColumnIndex).Name = "发送" Then
                 If DataGridViewM_History.Item(2, e.RowIndex).Value.ToString = "" Then
                     MsgBox("对不起，无法发送信息哦！", MsgBoxStyle.Exclamation, Me.Text)
                     Exit Sub
                 End If
                 Dim Encod As Encoding = Encoding.GetEncoding("GB2312")
-                Dim Url As String = DataGridViewM_History.Item(2, e.RowIndex).Value
-                Dim TBL As String = "nick=" & Url & "&uid_t=" & Url & "&status=1&gid=&suid="
-                TBL = "http://www.im.alisoft.com/webim/common/online_dispatch_v6.html?fromsite=cntaobao&fromid=&sendsite=cntaobao&sendid=" & Url & "&imstatus=1&moreProperties=" & System.Web.HttpUtility.UrlEncode(TBL, Encod)
+                Dim Nick As String = DataGridViewM_History.Item(2, e.RowIndex).Value
+                Dim TBL As String = "nick=" & Nick & "&uid_t=" & Nick & "&status=1&gid=&suid="
+                TBL = "http://www.im.alisoft.com/webim/common/online_dispatch_v6.html?fromsite=cntaobao&fromid=&sendsite=cntaobao&sendid=" & Nick & "&imstatus=1&moreProperties=" & System.Web.HttpUtility.UrlEncode(TBL, Encod)
                 Dim CreateIntime As New System.Windows.Forms.WebBrowser()
                 CreateIntime.ScriptErrorsSuppressed = True
                 CreateIntime.Navigate(TBL)
-                Dim uu As DataGridViewLinkCell = CType(mmm(e.ColumnIndex, e.RowIndex), DataGridViewLinkCell)
-                uu.LinkVisited = True
+                Dim linkCell As DataGridViewLinkCell = CType(dgv(e.ColumnIndex, e.RowIndex), DataGridViewLinkCell)
+                linkCell.LinkVisited = True
             End If
         Catch ex As Exception
 
@@ -74,7 +74,7 @@ Public Class FormRecommend
             If Not e.Value Is DBNull.Value Then e.Value = CDate(e.Value).ToString("MM月dd日 HH：mm")
         End If
 
-        If DataGridViewM_History.Columns(e.ColumnIndex).Name = "终身版" Or DataGridViewM_History.Columns(e.ColumnIndex).Name = "终身版" Then
+        If DataGridViewM_History.Columns(e.ColumnIndex).Name = "终身版" Then
             If e.Value Is DBNull.Value Then
                 e.Value = ""
             ElseIf e.Value = "1" Then
@@ -83,7 +83,7 @@ Public Class FormRecommend
         End If
 
 
-        If DataGridViewM_History.Columns(e.ColumnIndex).Name = "用户状态" Or DataGridViewM_History.Columns(e.ColumnIndex).Name = "用户状态" Then
+        If DataGridViewM_History.Columns(e.ColumnIndex).Name = "用户状态" Then
             If e.Value Is DBNull.Value Then
                 e.Value = ""
             ElseIf e.Value = "1" Then
@@ -146,13 +146,13 @@ Public Class FormRecommend
                 Dim myview As DataView = mydt.DefaultView
                 myview.Sort = "时间 DESC"
                 DataGridViewM_History.Columns("时间").HeaderCell.SortGlyphDirection = SortOrder.Descending
-                Dim checkCol2 As New DataGridViewLinkColumn()
-                DataGridViewM_History.Columns.Add(checkCol2)
-                checkCol2.Name = "发送"
-                checkCol2.UseColumnTextForLinkValue = True '显示文本框的内容
-                checkCol2.Text = "发送信息" '默认显示的内容
-                checkCol2.LinkBehavior = LinkBehavior.HoverUnderline '下划线
-                checkCol2.TrackVisitedState = True '保持访问状态
+                Dim linkCol As New DataGridViewLinkColumn()
+                DataGridViewM_History.Columns.Add(linkCol)
+                linkCol.Name = "发送"
+                linkCol.UseColumnTextForLinkValue = True '显示文本框的内容
+                linkCol.Text = "发送信息" '默认显示的内容
+                linkCol.LinkBehavior = LinkBehavior.HoverUnderline '下划线
+                linkCol.TrackVisitedState = True '保持访问状态
                 LinkLabelM_PCount.Text = CInt(MoniPage / 20) + 1 & "/" & CInt(MoniPage / 20) + 1
             End If
 
@@ -165,9 +165,9 @@ Public Class FormRecommend
 
     Public Function Post_MoniXMl2(ByVal Url As String, ByVal PostStr As String) As String
         Try
-            Dim utf8 As Encoding = Encoding.GetEncoding("GB2312")
+            Dim gb2312 As Encoding = Encoding.GetEncoding("GB2312")
             Url = "http://203.0.113.10:8000/GetMoni.aspx"
-            PostStr = "Action=Recommend&UID=" & user_user_id & "&UName=" & System.Web.HttpUtility.UrlEncode(VBAes_i(user_nick), utf8) & "&StaTime=" & DateTimePickerStart.Value.ToString("yyyy-MM-dd HH:mm:ss") & "&EndTime=" & DateTimePickerEnd.Value.ToString("yyyy-MM-dd HH:mm:ss") & "&PageNum=" & CStr(MoniPage) & "&RecordKey=" & GetMd5Hash(user_user_id & user_nick, 32)
+            PostStr = "Action=Recommend&UID=" & user_user_id & "&UName=" & System.Web.HttpUtility.UrlEncode(VBAes_i(user_nick), gb2312) & "&StaTime=" & DateTimePickerStart.Value.ToString("yyyy-MM-dd HH:mm:ss") & "&EndTime=" & DateTimePickerEnd.Value.ToString("yyyy-MM-dd HH:mm:ss") & "&PageNum=" & CStr(MoniPage) & "&RecordKey=" & GetMd5Hash(user_user_id & user_nick, 32)
             Dim request As HttpWebRequest
             request = HttpWebRequest.Create(Url)
             Dim postData As String = PostStr
